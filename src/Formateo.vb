@@ -504,15 +504,14 @@ Public Class Formateo
         Dim f As Double
         Dim str_DeletreoNumeros As String
         Try
-            ' Output characters are joined by "-": "AB12" gives "A-B-UNO-DOS". Hyphens in the
-            ' input are dropped, but the joiner depends only on position, so "-A" still gives
-            ' "-A".
+            ' Output pieces are joined by "-": "AB12" gives "A-B-UNO-DOS". Hyphens in the input
+            ' are dropped, so "-A1" gives "A-UNO".
             For f = 1 To str_Cadena.Length
                 str_Letra = Mid(str_Cadena, f, 1)
                 If str_Letra = "-" Then
                     Continue For
                 End If
-                If f > 1 Then
+                If str_Salida <> "" Then
                     str_Salida = str_Salida & "-"
                 End If
                 If IsNumeric(str_Letra) = True Then
@@ -699,7 +698,7 @@ Public Class Formateo
             ' Text already at or over the required length is returned unchanged, never cut.
             If str_Cadena.Length < int_Longitud_Requerida Then
                 str_Espacios = ""
-                For i = 1 To int_Longitud_Requerida - str_Cadena.Length - 1
+                For i = 1 To int_Longitud_Requerida - str_Cadena.Length
                     ' With a space as fill and bl_IsHTML set, each pad is "&nbsp;", so the result
                     ' has more characters than the length requested.
                     If str_Caracter = " " Then
@@ -733,25 +732,19 @@ Public Class Formateo
         Dim str_Letra1 As Char
         Dim str_Letra2 As Char
         Dim str_Letra3 As Char
-        Dim str_Salida As String
+        Dim str_Salida As String = ""
         Dim str_Posicion As Integer
         Dim I As Char
-        Dim str_Fin As Integer
         Try
             str_Posicion = 0
             For Each I In str_Cadena
                 Try
-                    ' The loop ends when the window runs past the end, which leaves the last two
-                    ' characters to the block after the loop.
+                    ' The loop ends when the window runs past the end, which leaves the last one or
+                    ' two characters to the loop after this one.
                     str_Letra1 = str_Cadena.Substring(str_Posicion, 1)
                     str_Letra2 = str_Cadena.Substring(str_Posicion + 1, 1)
                     str_Letra3 = str_Cadena.Substring(str_Posicion + 2, 1)
                 Catch exc As System.ArgumentOutOfRangeException
-                    If (str_Fin = 1) Or (str_Fin = 2) Then
-                        Exit For
-                    Else
-                        str_Fin = 0
-                    End If
                     Exit For
                 End Try
                 If str_Letra1 = "@" Then
@@ -759,7 +752,6 @@ Public Class Formateo
                         If str_Letra3 = "|" Then
                             str_Salida = str_Salida + "@"
                             str_Posicion = str_Posicion + 2
-                            str_Fin = 1
                         Else
                             str_Salida = str_Salida + " "
                         End If
@@ -776,26 +768,15 @@ Public Class Formateo
                 End If
                 str_Posicion = str_Posicion + 1
             Next
-            ' Appends the last two characters with "@" turned into a space and no line-break
-            ' handling. This runs only while str_Fin is 0, which stops being so once a "@@|" has
-            ' been met. Text shorter than 2 characters makes Substring throw here and the
-            ' exception message is returned.
-            If str_Fin = 0 Then
-                str_Letra1 = str_Cadena.Substring(str_Posicion, 1)
-                str_Letra2 = str_Cadena.Substring(str_Posicion + 1, 1)
-                If str_Letra1 = "@" Then
+            ' Appends the characters the window did not reach (none, one or two) with "@" turned
+            ' into a space and no line-break handling.
+            For Each I In str_Cadena.Substring(str_Posicion)
+                If I = "@" Then
                     str_Salida = str_Salida & " "
                 Else
-                    str_Salida = str_Salida & str_Letra1
+                    str_Salida = str_Salida & I
                 End If
-                If str_Letra2 = "@" Then
-                    str_Salida = str_Salida & " "
-                Else
-                    str_Salida = str_Salida & str_Letra2
-                End If
-            ElseIf str_Fin = 1 Then
-
-            End If
+            Next
             Return str_Salida
         Catch exc As System.Exception
             Return exc.Message

@@ -98,9 +98,8 @@ Public Class FuncionesConObjetos
         Else
             obj_Tabla = str_Tabla
         End If
-        ' The schema is always copied from the first table, whichever table str_Tabla selects.
-        dtr_Temp = ds_General.Tables(0).Clone
         If valida.ExisteInfoEnDATASET(ds_General, obj_Tabla) = True Then
+            dtr_Temp = ds_General.Tables(obj_Tabla).Clone
             Tabla = ds_General.Tables(obj_Tabla).DefaultView
             Select Case str_CampoBuscar
                 Case "--Todos--"

@@ -12,8 +12,14 @@ Public Class FuncionesDebugeo
             sFecha = Date.Today.ToString("yyyyMMdd")
             sHora = Date.Now.ToString("HHmmss")
             sSQL = "Insert into Acciones (Etiqueta, Mensaje, Fecha, Hora ) values ( '" + Replace(sEtiqueta, "'", "''") + "' , '" + Replace(sMensaje, "'", "''") + "' , '" + sFecha + "' , '" + sHora + "')"
-            OP_SQL.EjecutaQuerySQL(sSQL, "SERVER=203.0.113.10;User ID=sa;PWD=<password>;Initial Catalog=Sistemas")
-            IngresarAccion = ""
+            ' The connection string comes from My.Settings, so a host's .config can point it elsewhere.
+            ' EjecutaQuerySQL does not throw: a failure comes back as "0" and its message.
+            Dim dr_Resultado As DataRow = OP_SQL.EjecutaQuerySQL(sSQL, My.Settings.CadenaConexionDebugeo).Tables(0).Rows(0)
+            If dr_Resultado.Item("DsCancelado") = "1" Then
+                IngresarAccion = ""
+            Else
+                IngresarAccion = dr_Resultado.Item("DsDescError")
+            End If
         Catch ex As Exception
             IngresarAccion = ex.Message.ToString
         End Try

@@ -3,16 +3,21 @@ Imports System.Text.RegularExpressions
 Public Class Validaciones
 
     ''' <summary>
-    ''' int_NoTabla must be below Tables.Count. The Count &gt; 0 test only covers a DataSet with no
-    ''' tables.
+    ''' obj_NoTabla is a table index, numeric text such as "0" included, which must be below
+    ''' Tables.Count, or a table name; a name that is not there gives False. The Count &gt; 0 test
+    ''' only covers a DataSet with no tables.
     ''' </summary>
-    Public Function ExisteInfoEnDATASET(ByVal ds_Informacion As DataSet, ByVal int_NoTabla As Integer) As Boolean
+    Public Function ExisteInfoEnDATASET(ByVal ds_Informacion As DataSet, ByVal obj_NoTabla As Object) As Boolean
+
+        If IsNumeric(obj_NoTabla) Then
+            obj_NoTabla = CInt(obj_NoTabla)
+        End If
 
         '- Aquí verificamos que o no existen registros en el DATASET
         If Not ds_Informacion Is Nothing _
         AndAlso ds_Informacion.Tables.Count > 0 _
-        AndAlso Not ds_Informacion.Tables(int_NoTabla) Is Nothing _
-        AndAlso ds_Informacion.Tables(int_NoTabla).Rows.Count > 0 Then
+        AndAlso Not ds_Informacion.Tables(obj_NoTabla) Is Nothing _
+        AndAlso ds_Informacion.Tables(obj_NoTabla).Rows.Count > 0 Then
             Return True
         End If
 
@@ -802,10 +807,7 @@ Public Class Validaciones
             '- y si un programador se percató de utilizar el argumento
             '- LO cual reactiva la función completamente y se validan la fechas...
             If PermitirIgualdad = False Then
-                ' Equality is tested on the input text, not on the parsed dates. The same day
-                ' written with and without leading zeros compares unequal here, and it has already
-                ' passed the order check above.
-                If sFechaIni = sFechaFin Then
+                If sFechaI = sFechaF Then
                     Arr_Respuesta(0) = "-3"
                     Arr_Respuesta(1) = "Fecha iguales "
 

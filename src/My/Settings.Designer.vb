@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("SERVER=203.0.113.10;User ID=sa;PWD=<password>;Initial Catalog=Sistemas")>  _
+        Public ReadOnly Property CadenaConexionDebugeo() As String
+            Get
+                Return CType(Me("CadenaConexionDebugeo"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
