@@ -86,7 +86,8 @@ Public Class CargarDDL
             ByVal bMostrarTitulo As Boolean, _
             ByVal sIngresarMensaje As Boolean, _
             ByVal sTexto As String) As DropDownList
-        Dim iCont As Integer = 1
+        ' Hour 00 is left out only of the 12-hour list without AM/PM, which runs 01 to 12.
+        Dim iCont As Integer = IIf(bHoraMilitar Or bMostrarTitulo, 0, 1)
         Dim sDato As String
         Dim sDatoMostrar As String
         Dim sMensaje As String = ""
@@ -107,10 +108,10 @@ Public Class CargarDDL
                 End If
                 sDatoMostrar = FormateaConceroInicial(CType(iCont, String))
             Else
-                If iCont > 12 Then
+                If iCont > 12 Or (iCont = 12 And bMostrarTitulo) Then
                     If bMostrarTitulo Then
                         sMensaje = " PM"
-                        sDatoMostrar = FormateaConceroInicial(CType(iCont - 12, String))
+                        sDatoMostrar = FormateaConceroInicial(CType(IIf(iCont = 12, 12, iCont - 12), String))
                     Else
                         sMensaje = ""
                         sDatoMostrar = "X"
@@ -121,7 +122,7 @@ Public Class CargarDDL
                     Else
                         sMensaje = ""
                     End If
-                    sDatoMostrar = FormateaConceroInicial(CType(iCont, String))
+                    sDatoMostrar = FormateaConceroInicial(CType(IIf(iCont = 0, 12, iCont), String))
                 End If
             End If
             If bMostra30Minutos Then
@@ -147,10 +148,10 @@ Public Class CargarDDL
                     End If
                     sDatoMostrar = FormateaConceroInicial(CType(iCont, String))
                 Else
-                    If iCont > 12 Then
+                    If iCont > 12 Or (iCont = 12 And bMostrarTitulo) Then
                         If bMostrarTitulo Then
                             sMensaje = " PM"
-                            sDatoMostrar = FormateaConceroInicial(CType(iCont - 12, String))
+                            sDatoMostrar = FormateaConceroInicial(CType(IIf(iCont = 12, 12, iCont - 12), String))
                         Else
                             sMensaje = ""
                             sDatoMostrar = "X"
@@ -161,7 +162,7 @@ Public Class CargarDDL
                         Else
                             sMensaje = ""
                         End If
-                        sDatoMostrar = FormateaConceroInicial(CType(iCont, String))
+                        sDatoMostrar = FormateaConceroInicial(CType(IIf(iCont = 0, 12, iCont), String))
                     End If
                 End If
                 sDato = FormateaConceroInicial(CType(iCont, String)) & "30"

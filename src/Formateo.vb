@@ -465,10 +465,12 @@ Public Class Formateo
                 Next
                 ' para cada parte de 3 en 3 concateno poniendo comas
                 For num_parte = 0 To numero_partes
-                    ' Every group after the first gets a comma, so a length that is a multiple of
-                    ' 3 first yields ",123,456"; the TrimStart below removes that leading comma.
+                    ' A leading group that is empty or only the minus sign gets no comma after it,
+                    ' so "123456" gives "123,456" and "-123456" gives "-123,456".
                     If num_parte = 0 Then
                         str_temporal_parte = str_Cantidad_solo(num_parte)
+                    ElseIf str_temporal_parte = "-" Or str_temporal_parte.Trim.Length = 0 Then
+                        str_temporal_parte = str_temporal_parte & str_Cantidad_solo(num_parte)
                     Else
                         str_temporal_parte = str_temporal_parte & "," & str_Cantidad_solo(num_parte)
                     End If
@@ -822,9 +824,11 @@ Public Class Formateo
         Dim i As Integer
         Dim num_longitud As Integer
         Dim str_Decimales As String
-        ' Declared outside the Try, so text that Int cannot convert raises to the caller instead
-        ' of returning a message. Int keeps the whole part: "12.345" gives "12".
-        Dim str_enteros As String = Int(str_Numero)
+        ' Declared outside the Try, so text that Fix cannot convert raises to the caller instead
+        ' of returning a message. Fix keeps the whole part and its sign: "12.345" gives "12" and
+        ' "-12.3" gives "-12"; "-0.35" keeps its sign as "-0".
+        Dim str_enteros As String = Fix(str_Numero)
+        If Left(str_Numero, 1) = "-" And Left(str_enteros, 1) <> "-" Then str_enteros = "-" & str_enteros
         Try
             ' The decimals are whatever follows the integer digits and one separator character:
             ' "12.345" gives "345". Without a separator, int_Decimales zeros are used.
@@ -845,13 +849,15 @@ Public Class Formateo
                 If Mid(str_Decimales, int_Decimales + 1, 1) >= "5" Then
                     str_Decimales = Left(str_Decimales, int_Decimales)
                     num_longitud = str_Decimales.Length
-                    Dim dbl_NumeroTemp As Double = Convert.ToDouble(str_Decimales)
+                    ' With int_Decimales 0 no digit is kept, and Val reads the empty text as 0.
+                    Dim dbl_NumeroTemp As Double = Val(str_Decimales)
                     dbl_NumeroTemp = dbl_NumeroTemp + 1
                     ' A carry shows as the incremented value being one digit longer than
                     ' int_Decimales: "12.995" with 2 gives 99 + 1 = 100, three digits, so the
-                    ' integer part becomes 13, the decimals "00", and the result "13.00".
+                    ' integer part becomes 13, the decimals "00", and the result "13.00". A
+                    ' negative number carries away from zero: "-12.995" gives "-13.00".
                     If Len(CStr(dbl_NumeroTemp)) = int_Decimales + 1 Then
-                        str_enteros = CDbl(str_enteros) + 1
+                        str_enteros = CDbl(str_enteros) + IIf(Left(str_Numero, 1) = "-", -1, 1)
                     End If
                     str_Decimales = Right(dbl_NumeroTemp, int_Decimales)
                     ' Restores leading zeros lost in the Double conversion: "1.045" with 2 gives
@@ -903,37 +909,42 @@ Public Class Formateo
         Devolver = Replace(Devolver, "<", "") 'Menor que
         Devolver = Replace(Devolver, ">", "") 'Mayor que
         ' Keywords are removed as plain substrings, also inside ordinary words: "selection"
-        ' becomes "ion" and "nullify" becomes "ify".
-        Devolver = Replace(Devolver, "script", "") 'Script
-        Devolver = Replace(Devolver, "select", "") 'SELECT
-        Devolver = Replace(Devolver, "table", "") 'table
-        Devolver = Replace(Devolver, "create", "") 'Create
-        Devolver = Replace(Devolver, "insert", "") 'Insert
-        Devolver = Replace(Devolver, "update", "") 'UPDATE
-        Devolver = Replace(Devolver, "delete", "") 'DELETE
-        Devolver = Replace(Devolver, "drop", "") 'DROP
-        Devolver = Replace(Devolver, "exec", "") 'Exec
-        Devolver = Replace(Devolver, "declare", "") 'DECLARE
-        Devolver = Replace(Devolver, "alter", "") 'ALTER
-        Devolver = Replace(Devolver, "union", "") 'UNION al inyectar codigo
-        Devolver = Replace(Devolver, "null", "")  'NULL al inyectar codigo
-        Devolver = Replace(Devolver, "schema", "")  'esquema de las tablas
-        Devolver = Replace(Devolver, "execute", "")  'ejecutar
-        Devolver = Replace(Devolver, "SCRIPT", "") 'Script
-        Devolver = Replace(Devolver, "SELECT", "") 'SELECT
-        Devolver = Replace(Devolver, "TABLE", "") 'table
-        Devolver = Replace(Devolver, "CREATE", "") 'Create
-        Devolver = Replace(Devolver, "INSERT", "") 'Insert
-        Devolver = Replace(Devolver, "UPDATE", "") 'UPDATE
-        Devolver = Replace(Devolver, "DELETE", "") 'DELETE
-        Devolver = Replace(Devolver, "DROP", "") 'DROP
-        Devolver = Replace(Devolver, "EXEC", "") 'Exec
-        Devolver = Replace(Devolver, "DECLARE", "") 'DECLARE
-        Devolver = Replace(Devolver, "ALTER", "") 'ALTER
-        Devolver = Replace(Devolver, "UNION", "") 'UNION al inyectar codigo
-        Devolver = Replace(Devolver, "NULL", "")  'NULL al inyectar codigo
-        Devolver = Replace(Devolver, "SCHEMA", "")  'esquema de las tablas
-        Devolver = Replace(Devolver, "EXECUTE", "")  'ejecutar
+        ' becomes "ion" and "nullify" becomes "ify". The removal is repeated until nothing
+        ' changes, so a keyword split by another one, as in "seldroplect", is removed too.
+        Dim Anterior As String
+        Do
+            Anterior = Devolver
+            Devolver = Replace(Devolver, "script", "") 'Script
+            Devolver = Replace(Devolver, "select", "") 'SELECT
+            Devolver = Replace(Devolver, "table", "") 'table
+            Devolver = Replace(Devolver, "create", "") 'Create
+            Devolver = Replace(Devolver, "insert", "") 'Insert
+            Devolver = Replace(Devolver, "update", "") 'UPDATE
+            Devolver = Replace(Devolver, "delete", "") 'DELETE
+            Devolver = Replace(Devolver, "drop", "") 'DROP
+            Devolver = Replace(Devolver, "exec", "") 'Exec
+            Devolver = Replace(Devolver, "declare", "") 'DECLARE
+            Devolver = Replace(Devolver, "alter", "") 'ALTER
+            Devolver = Replace(Devolver, "union", "") 'UNION al inyectar codigo
+            Devolver = Replace(Devolver, "null", "")  'NULL al inyectar codigo
+            Devolver = Replace(Devolver, "schema", "")  'esquema de las tablas
+            Devolver = Replace(Devolver, "execute", "")  'ejecutar
+            Devolver = Replace(Devolver, "SCRIPT", "") 'Script
+            Devolver = Replace(Devolver, "SELECT", "") 'SELECT
+            Devolver = Replace(Devolver, "TABLE", "") 'table
+            Devolver = Replace(Devolver, "CREATE", "") 'Create
+            Devolver = Replace(Devolver, "INSERT", "") 'Insert
+            Devolver = Replace(Devolver, "UPDATE", "") 'UPDATE
+            Devolver = Replace(Devolver, "DELETE", "") 'DELETE
+            Devolver = Replace(Devolver, "DROP", "") 'DROP
+            Devolver = Replace(Devolver, "EXEC", "") 'Exec
+            Devolver = Replace(Devolver, "DECLARE", "") 'DECLARE
+            Devolver = Replace(Devolver, "ALTER", "") 'ALTER
+            Devolver = Replace(Devolver, "UNION", "") 'UNION al inyectar codigo
+            Devolver = Replace(Devolver, "NULL", "")  'NULL al inyectar codigo
+            Devolver = Replace(Devolver, "SCHEMA", "")  'esquema de las tablas
+            Devolver = Replace(Devolver, "EXECUTE", "")  'ejecutar
+        Loop While Devolver <> Anterior
         Devolver = Replace(Devolver, ";", "")    'Punto y Coma
         Devolver = Replace(Devolver, Chr(34), "") 'Comillas Dobles
         ' This must run before vbNullChar is removed below; otherwise the Chr(0) marker would

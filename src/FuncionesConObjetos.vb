@@ -31,16 +31,17 @@ Public Class FuncionesConObjetos
                 Case Else
                     str_Tipo = ds_General.Tables(obj_Tabla).Columns(str_CampoBuscar).DataType.Name
 
-                    ' Column types not listed here leave the value unchanged, and it is applied as
-                    ' the whole filter expression.
+                    ' Column types not listed here are compared with the value as quoted text,
+                    ' which the filter converts to the column's type.
                     Select Case str_Tipo
-                        Case "Decimal", "Int32", "Int16"
+                        Case "Decimal", "Int32", "Int16", "Int64", "Double"
                             If IsNumeric(str_ValorBuscar) = False Then
                                 Return "Debe Ingresar un valor númerico"
                             Else
-                                ' Only the part before the first dot is kept, and separators and
-                                ' "$" are then removed. For example, "$1,234.56" becomes "$1,234",
-                                ' then "1234", giving "Campo = 1234".
+                                ' Separators and "$" are removed from the part before the first
+                                ' dot, and the decimals are put back after it. For example,
+                                ' "$1,234.56" becomes "$1,234", then "1234", giving
+                                ' "Campo = 1234.56".
                                 Filtros = str_ValorBuscar.Split(".")
                                 If Filtros.Length > 0 Then
                                     str_ValorBuscar = Filtros(0)
@@ -48,6 +49,9 @@ Public Class FuncionesConObjetos
                                 str_ValorBuscar = str_ValorBuscar.Replace(",", "")
                                 str_ValorBuscar = str_ValorBuscar.Replace(".", "")
                                 str_ValorBuscar = str_ValorBuscar.Replace("$", "")
+                                If Filtros.Length > 1 Then
+                                    str_ValorBuscar = str_ValorBuscar & "." & Filtros(1)
+                                End If
 
                                 str_ValorBuscar = str_CampoBuscar & " = " & str_ValorBuscar
                             End If
@@ -61,6 +65,8 @@ Public Class FuncionesConObjetos
                             Else
                                 str_ValorBuscar = str_CampoBuscar & " = '" & str_ValorBuscar & "'"
                             End If
+                        Case Else
+                            str_ValorBuscar = str_CampoBuscar & " = '" & Replace(str_ValorBuscar, "'", "''") & "'"
                     End Select
             End Select
 
@@ -109,7 +115,7 @@ Public Class FuncionesConObjetos
                     str_Tipo = ds_General.Tables(obj_Tabla).Columns(str_CampoBuscar).DataType.Name
 
                     Select Case str_Tipo
-                        Case "Decimal", "Int32", "Double"
+                        Case "Decimal", "Int32", "Int16", "Int64", "Double"
                             If IsNumeric(str_ValorBuscar) = False Then
                                 Return "Debe Ingresar un valor númerico"
                             Else
@@ -120,6 +126,9 @@ Public Class FuncionesConObjetos
                                 str_ValorBuscar = str_ValorBuscar.Replace(",", "")
                                 str_ValorBuscar = str_ValorBuscar.Replace(".", "")
                                 str_ValorBuscar = str_ValorBuscar.Replace("$", "")
+                                If Filtros.Length > 1 Then
+                                    str_ValorBuscar = str_ValorBuscar & "." & Filtros(1)
+                                End If
 
                                 str_ValorBuscar = str_CampoBuscar & " = " & str_ValorBuscar
                             End If
@@ -131,6 +140,8 @@ Public Class FuncionesConObjetos
                             Else
                                 str_ValorBuscar = str_CampoBuscar & " = '" & str_ValorBuscar & "'"
                             End If
+                        Case Else
+                            str_ValorBuscar = str_CampoBuscar & " = '" & Replace(str_ValorBuscar, "'", "''") & "'"
 
                     End Select
             End Select

@@ -192,7 +192,7 @@ Public Class OperacionDataSet
                 Dv_DataSet.Sort = str_IdNomCampo
                 For Each drv_fila In Dv_DataSet
                     str_Sig = CType(drv_fila(str_IdNomCampo), String)
-                    If str_Actual <> str_Sig Then
+                    If str_Actual Is Nothing OrElse str_Actual <> str_Sig Then
                         str_Actual = str_Sig
                         dt_DataSet.ImportRow(drv_fila.Row) 'copiar fila a fila
                     End If
@@ -257,8 +257,9 @@ Public Class OperacionDataSet
 
         CampoOrdenar = CampoAOrdenar
 
-        ' The sort expression is the field plus direction, for example "Nombre DESC".
-        Dv_DataView.Sort = CampoOrdenar & " " & ordenCrit
+        ' The sort expression is the field plus direction, for example "Nombre DESC". An empty
+        ' field leaves the view's sort as it was.
+        If CampoOrdenar <> "" Then Dv_DataView.Sort = CampoOrdenar & " " & ordenCrit
 
         If Not CampoOrdenar Is Nothing Then
             If CampoOrdenar.ToString <> "" Then
@@ -323,6 +324,7 @@ Public Class Operaciones_SQL
             dsDataset = obj_Funcion.VerificaExistenciaCampoError(dsDataset)
             Return dsDataset
         Catch objError As Exception
+            scSqlConexion.Close()
             Return obj_Funcion.CreaDataSetError("0", objError.Message.ToString())
         End Try
     End Function
@@ -336,6 +338,8 @@ Public Class Operaciones_SQL
         Dim intResultadoScalar As Integer = 0
         Try
             scSqlConexion = AbrirConexionSql(strCadenaConexion)
+            ' A connection that failed to open is opened again so that its error is the one reported.
+            If scSqlConexion.State <> ConnectionState.Open Then scSqlConexion.Open()
             scSqlComando = New SqlCommand(strSQL, scSqlConexion)
             ' ExecuteScalar reads the first column of the first row. With no rows it yields
             ' Nothing, which converts to 0. A null or non-numeric value throws and is reported as
@@ -346,6 +350,7 @@ Public Class Operaciones_SQL
             dsDataset = obj_Funcion.CreaDataSetError("1", intResultadoScalar.ToString())
             Return dsDataset
         Catch objError As Exception
+            scSqlConexion.Close()
             dsDataset = obj_Funcion.CreaDataSetError("0", objError.Message)
             Return dsDataset
         End Try
@@ -356,7 +361,7 @@ Public Class Operaciones_SQL
         Dim sConexion As String = sCadenaConexion
         Dim scSqlConexion As SqlConnection = New SqlConnection(sConexion)
         Try
-            ' Open errors are discarded here. The caller's next command raises them instead.
+            ' Open errors are discarded here. The caller's next command or Open raises them instead.
             scSqlConexion.Open()
         Catch objError As Exception
         End Try

@@ -349,7 +349,7 @@ Public Class Validaciones
         If ExisteInfoEnDATASET(Ds_Informacion, int_NoTabla) Then
 
             '- Ahora, debemos validar si el DATASET contiene o nó campo de error...
-            If VerificaExistenciaCampo(Ds_Informacion, "0", "DSCANCELADO") Then
+            If VerificaExistenciaCampo(Ds_Informacion, int_NoTabla, "DSCANCELADO") Then
 
                 ' A flag of exactly 1 means the operation went through. Any other value, including
                 ' text that Val reads as 0, is reported as an error using the row's DSDESCERROR
@@ -388,7 +388,10 @@ Public Class Validaciones
         If ObjValidaciones_a.ExisteInfoEnDATASET(MyDataSet, "0") Then
             If ObjValidaciones_a.VerificaExistenciaCampo(MyDataSet, "0", "DsCancelado") = False Then
                 If ObjValidaciones_a.VerificaExistenciaCampo(MyDataSet, "0", "DSCANCELADO") = False Then
-                    MyDataSet.Tables(0).Columns.Add("DsCancelado", GetType(System.String))
+                    ' A column that is there but empty in the first row is not added again.
+                    If Not MyDataSet.Tables(0).Columns.Contains("DsCancelado") Then
+                        MyDataSet.Tables(0).Columns.Add("DsCancelado", GetType(System.String))
+                    End If
                     ' "1" is the no-error value that Valida_Existencia_Errores expects.
                     MyDataSet.Tables(0).Rows(0).Item("DsCancelado") = "1"
                 End If
@@ -404,7 +407,9 @@ Public Class Validaciones
 
             Else
                 '- O, existe el DataSet , pero está Vacío, en el cual SI hay campos, pero no hay renglones..
-                MyDataSet.Tables(0).Columns.Add("DsCancelado", GetType(System.String))
+                If Not MyDataSet.Tables(0).Columns.Contains("DsCancelado") Then
+                    MyDataSet.Tables(0).Columns.Add("DsCancelado", GetType(System.String))
+                End If
 
             End If
         End If
@@ -488,10 +493,10 @@ Public Class Validaciones
                     ' Matches the CLR type name of the column. Columns of any type not listed
                     ' below, such as Int64 or Int16, keep their nulls.
                     Select Case TipoColumna
-                        Case "Decimal", "Int32", "Double", "Single", "Float"
+                        Case "Decimal", "Int32", "Double", "Single", "Float", "Byte"
                             dr(dc.ColumnName) = 0
 
-                        Case "String", "Char", "nVarChar", "Memo", "Short", "Byte"
+                        Case "String", "Char", "nVarChar", "Memo", "Short"
                             dr(dc.ColumnName) = " "
 
                         Case "DateTime"
@@ -524,9 +529,9 @@ Public Class Validaciones
 
         For Cont_ds = 1 To ds_General.Tables(blah).Rows.Count
 
-            ' Rows are scanned in order and the first match ends the search. An empty table
-            ' returns False.
-            If ds_General.Tables(blah).Rows(Cont_ds - 1).Item(Campo_En_DataSet) = Informacion_Busqueda Then 'Existe el elemento
+            ' Rows are scanned in order and the first match ends the search; rows whose field is
+            ' null are skipped. An empty table returns False.
+            If Not IsDBNull(ds_General.Tables(blah).Rows(Cont_ds - 1).Item(Campo_En_DataSet)) AndAlso ds_General.Tables(blah).Rows(Cont_ds - 1).Item(Campo_En_DataSet) = Informacion_Busqueda Then 'Existe el elemento
                 Return True
 
             End If
@@ -552,7 +557,7 @@ Public Class Validaciones
             End If
 
             For Cont_ds = 1 To ds_General.Tables(blah).Rows.Count
-                If ds_General.Tables(blah).Rows(Cont_ds - 1).Item(CampoBusqueda_En_DataSet) = Informacion_Busqueda Then 'Existe el elemento
+                If Not IsDBNull(ds_General.Tables(blah).Rows(Cont_ds - 1).Item(CampoBusqueda_En_DataSet)) AndAlso ds_General.Tables(blah).Rows(Cont_ds - 1).Item(CampoBusqueda_En_DataSet) = Informacion_Busqueda Then 'Existe el elemento
                     ' Returns the value from the first matching row only. If nothing matches, the
                     ' result is "--".
                     Return ds_General.Tables(blah).Rows(Cont_ds - 1).Item(CampoInformacion_En_DataSet)

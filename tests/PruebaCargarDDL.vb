@@ -42,10 +42,10 @@ Public Class PruebaCargarDDL
     <Fact>
     Public Sub LlenarDDL_HorasEn24HorasConMediasHoras()
         cargar.LlenarDDL_Horas(ddl, True, True, True, False, "")
-        Assert.Equal(46, ddl.Items.Count)
-        Assert.Equal({"01:00 Horas", "01:30 Horas", "02:00 Horas"}, Textos().Take(3).ToArray())
-        Assert.Equal({"0100", "0130", "0200"}, Valores().Take(3).ToArray())
-        Assert.Equal("23:30 Horas", ddl.Items(45).Text)
+        Assert.Equal(48, ddl.Items.Count)
+        Assert.Equal({"00:00 Horas", "00:30 Horas", "01:00 Horas"}, Textos().Take(3).ToArray())
+        Assert.Equal({"0000", "0030", "0100"}, Valores().Take(3).ToArray())
+        Assert.Equal("23:30 Horas", ddl.Items(47).Text)
     End Sub
 
     <Fact>
@@ -53,20 +53,23 @@ Public Class PruebaCargarDDL
         cargar.LlenarDDL_Horas(ddl, False, False, False, True, "Hora")
         Assert.Equal({"01", "02", "03", "04", "05", "06", "07", "08", "09", "10", "11", "12", "Hora"}, Textos())
         cargar.LlenarDDL_Horas(ddl, False, False, True, False, "")
-        Assert.Equal("01 AM", ddl.Items(0).Text)
-        Assert.Equal("11 PM", ddl.Items(22).Text)
-        Assert.Equal("23", ddl.Items(22).Value)
+        Assert.Equal({"12 AM", "01 AM"}, Textos().Take(2).ToArray())
+        Assert.Equal({"00", "01"}, Valores().Take(2).ToArray())
+        Assert.Equal({"11 AM", "12 PM", "01 PM"}, Textos().Skip(11).Take(3).ToArray())
+        Assert.Equal("12", ddl.Items(12).Value)
+        Assert.Equal("11 PM", ddl.Items(23).Text)
+        Assert.Equal("23", ddl.Items(23).Value)
     End Sub
 
     <Fact>
     Public Sub Llenar_HorasConSoloCeroMinutosOmiteLasMediasHoras()
         cargar.LlenarDDL_Horas(ddl, True, False, True, False, False, "")
-        Assert.Equal(23, ddl.Items.Count)
-        Assert.Equal("01:00", ddl.Items(0).Text)
-        Assert.Equal("2300", ddl.Items(22).Value)
+        Assert.Equal(24, ddl.Items.Count)
+        Assert.Equal("00:00", ddl.Items(0).Text)
+        Assert.Equal("2300", ddl.Items(23).Value)
         cargar.Llenar_Horas(ddl, True, False, False, False, False, "")
-        Assert.Equal("01", ddl.Items(0).Text)
-        Assert.Equal("01", ddl.Items(0).Value)
+        Assert.Equal("00", ddl.Items(0).Text)
+        Assert.Equal("00", ddl.Items(0).Value)
     End Sub
 
     <Fact>

@@ -70,6 +70,7 @@ Public Class PruebaFormateo
     Public Sub FormatoCantidadAgrupaSinDecimales()
         Assert.Equal("1,234,567", formato.FormatoCantidad("1234567.89"))
         Assert.Equal("123,456", formato.FormatoCantidad("123456"))
+        Assert.Equal("-123,456", formato.FormatoCantidad("-123456"))
         Assert.Equal("12", formato.FormatoCantidad("12"))
         Assert.Equal("Dato Invalido", formato.FormatoCantidad(Nothing))
     End Sub
@@ -135,6 +136,10 @@ Public Class PruebaFormateo
         Assert.Equal("1.05", formato.Redondea_Cantidad("1.045", 2))
         Assert.Equal("1.50", formato.Redondea_Cantidad("1.5", 2))
         Assert.Equal("7.00", formato.Redondea_Cantidad("7", 2))
+        Assert.Equal("-12.3", formato.Redondea_Cantidad("-12.3", 1))
+        Assert.Equal("-13.00", formato.Redondea_Cantidad("-12.995", 2))
+        Assert.Equal("-0.4", formato.Redondea_Cantidad("-0.35", 1))
+        Assert.Equal("13.", formato.Redondea_Cantidad("12.5", 0))
     End Sub
 
     <Fact>
@@ -143,6 +148,7 @@ Public Class PruebaFormateo
         Assert.Equal("ana-b@x.com", formato.EliminaSimbolosSQL("Ana-B@x.com'", True))
         Assert.Equal("anabx.com", formato.EliminaSimbolosSQL("Ana-B@x.com", False))
         Assert.Equal("ion", formato.EliminaSimbolosSQL("Selection", False))
+        Assert.Equal(" * from t", formato.EliminaSimbolosSQL("SelDROPect * from t", False))
         Assert.Equal("  ", formato.EliminaSimbolosSQL("  ", False))
     End Sub
 End Class

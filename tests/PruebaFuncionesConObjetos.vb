@@ -49,4 +49,25 @@ Public Class PruebaFuncionesConObjetos
         Assert.Equal("Debe Ingresar un valor númerico", funciones.BuscarInformacionDataSet(CreaClientes(), "Clientes", "x", "Edad"))
         Assert.Equal("No hay Datos", funciones.BuscarInformacionDataSet(CreaClientes(), "Proveedores", "30", "Edad"))
     End Sub
+
+    <Fact>
+    Public Sub AmbasBusquedasGuardanLosDecimalesYFiltranLosDemasTipos()
+        Dim dt As DataTable = ds.Tables("Clientes")
+        dt.Columns.Add("Saldo", GetType(Decimal))
+        dt.Columns.Add("Folio", GetType(Long))
+        For i As Integer = 0 To 2
+            dt.Rows(i)("Saldo") = {12.5D, 12D, 0.5D}(i)
+            dt.Rows(i)("Folio") = 100L + i
+        Next
+        dt.Rows(1)("Seleccionado") = True
+        Assert.Equal("", funciones.BuscarInformacion(ds, "Clientes", grid, "$12.50", "Saldo"))
+        Assert.Equal("Ana", NombresEnGrid())
+        Assert.Equal("", funciones.BuscarInformacion(ds, "Clientes", grid, "102", "Folio"))
+        Assert.Equal("Carla", NombresEnGrid())
+        Assert.Equal("", funciones.BuscarInformacion(ds, "Clientes", grid, "True", "Seleccionado"))
+        Assert.Equal("Beto", NombresEnGrid())
+        Assert.Equal("Ana", Nombres(funciones.BuscarInformacionDataSet(ds.Copy(), "Clientes", "12.5", "Saldo").Tables(0)))
+        Assert.Equal("Carla", Nombres(funciones.BuscarInformacionDataSet(ds.Copy(), "Clientes", "102", "Folio").Tables(0)))
+        Assert.Equal("Beto", Nombres(funciones.BuscarInformacionDataSet(ds.Copy(), "Clientes", "True", "Seleccionado").Tables(0)))
+    End Sub
 End Class

@@ -82,6 +82,7 @@ Public Class PruebaOperacionDataSet
         Assert.Equal(25, vista(2)("Edad"))
         Assert.Equal("Edad ASC", op.OrdenaColumnaEnDataSet(ds, "Clientes", "Edad", True).Sort)
         Assert.Equal("Beto", vista(0)("Nombre"))
+        Assert.Equal("Edad ASC", op.OrdenaColumnaEnDataSet(ds, "Clientes", "", False).Sort)
     End Sub
 
     <Fact>

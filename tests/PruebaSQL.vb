@@ -38,6 +38,15 @@ Public Class PruebaSQL
     End Sub
 
     <Fact>
+    Public Sub LasFallasDevuelvenLaConexion()
+        ' With a pool of one connection, a connection kept after a failure leaves none for the next call.
+        Dim sUnaConexion As String = sConexion & ";Max Pool Size=1;Connect Timeout=2;Application Name=UnaConexion"
+        Assert.Equal("0", sql.TraeDataSetSQL("SELECT * FROM NoExiste", sUnaConexion).Tables(0).Rows(0)("DsCancelado"))
+        Assert.Equal("0", sql.EjecutaQuerySQL("SELECT NULL", sUnaConexion).Tables(0).Rows(0)("DsCancelado"))
+        Assert.Equal("7", sql.EjecutaQuerySQL("SELECT 7", sUnaConexion).Tables(0).Rows(0)("DsDescError"))
+    End Sub
+
+    <Fact>
     Public Sub IngresarAccionEscribeLaAccionOAvisaDelError()
         ' IngresarAccion connects through the setting, which App.config points at the stand-in.
         Dim tipoAjustes As Type = GetType(FuncionesDebugeo).Assembly.GetType("FuncionesGenerales.My.MySettings")

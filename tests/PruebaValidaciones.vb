@@ -69,6 +69,10 @@ Public Class PruebaValidaciones
         Assert.Equal("@", valida.Valida_Existencia_Errores(valida.CreaDataSetError("1", "--"), 0))
         Assert.Equal("Operación NO Existosa. Sw no contiene Campo de Error (DSCANCELADO)", valida.Valida_Existencia_Errores(ds, 0))
         Assert.Equal("@", valida.Valida_Existencia_Errores(New DataSet, 0))
+        Dim dt As DataTable = valida.CreaDataSetError("0", "en la segunda").Tables(0)
+        dt.TableName = "Errores"
+        ds.Tables.Add(dt.Copy())
+        Assert.Equal("ERROR: en la segunda", valida.Valida_Existencia_Errores(ds, 2))
     End Sub
 
     <Fact>
@@ -78,6 +82,9 @@ Public Class PruebaValidaciones
         Dim ds_Vacio As New DataSet
         ds_Vacio.Tables.Add("Vacia").Columns.Add("A")
         Assert.True(valida.VerificaExistenciaCampoError(ds_Vacio).Tables(0).Columns.Contains("DsCancelado"))
+        Assert.Equal(2, valida.VerificaExistenciaCampoError(ds_Vacio).Tables(0).Columns.Count)
+        ds_Vacio.Tables(0).Rows.Add("a", DBNull.Value)
+        Assert.Equal("1", valida.VerificaExistenciaCampoError(ds_Vacio).Tables(0).Rows(0)("DsCancelado"))
         Dim ds_Error As DataSet = valida.VerificaExistenciaCampoError(Nothing)
         Assert.Equal({"DsCancelado", "DsDescError"}, ds_Error.Tables(0).Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray())
         Assert.Equal(0, ds_Error.Tables(0).Rows.Count)
@@ -95,7 +102,8 @@ Public Class PruebaValidaciones
     Public Sub Eliminar_Nulos_En_DatasetReemplazaSegunElTipo()
         Dim dt As DataTable = ds.Tables("Clientes")
         dt.Columns.Add("Llave", GetType(Long))
-        dt.Rows.Add(Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
+        dt.Columns.Add("Nivel", GetType(Byte))
+        dt.Rows.Add(Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
         valida.Eliminar_Nulos_En_Dataset(ds, "Clientes")
         Dim fila As DataRow = dt.Rows(3)
         Assert.Equal(" ", fila("Nombre"))
@@ -103,6 +111,7 @@ Public Class PruebaValidaciones
         Assert.Equal(New DateTime(1900, 1, 1), fila("Alta"))
         Assert.Equal(False, fila("Seleccionado"))
         Assert.True(fila.IsNull("Llave"))
+        Assert.Equal(CByte(0), fila("Nivel"))
     End Sub
 
     <Fact>
@@ -110,6 +119,8 @@ Public Class PruebaValidaciones
         Assert.True(valida.ExisteElementoEnDataSet(ds, "Clientes", "Nombre", "Beto"))
         Assert.True(valida.ExisteElementoEnDataSet(ds, "1", "Edad", "25"))
         Assert.False(valida.ExisteElementoEnDataSet(ds, "Clientes", "Nombre", "Nadie"))
+        ds.Tables("Clientes").Rows(0)("Nombre") = DBNull.Value
+        Assert.True(valida.ExisteElementoEnDataSet(ds, "Clientes", "Nombre", "Beto"))
     End Sub
 
     <Fact>
@@ -117,6 +128,8 @@ Public Class PruebaValidaciones
         Assert.Equal("Ana", valida.RetornaValorEnDataSet(ds, "Clientes", "Edad", "30", "Nombre"))
         Assert.Equal("--", valida.RetornaValorEnDataSet(ds, "1", "Edad", "99", "Nombre"))
         Assert.Contains("NoExiste", valida.RetornaValorEnDataSet(ds, "Clientes", "NoExiste", "30", "Nombre"))
+        ds.Tables("Clientes").Rows(0)("Nombre") = DBNull.Value
+        Assert.Equal("2", valida.RetornaValorEnDataSet(ds, "Clientes", "Nombre", "Beto", "Id"))
     End Sub
 
     <Fact>
