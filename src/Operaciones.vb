@@ -257,13 +257,11 @@ Public Class OperacionDataSet
 
         CampoOrdenar = CampoAOrdenar
 
-        ' The sort expression is the field plus direction, for example "Nombre DESC". An empty
-        ' field leaves the view's sort as it was.
-        If CampoOrdenar <> "" Then Dv_DataView.Sort = CampoOrdenar & " " & ordenCrit
-
         If Not CampoOrdenar Is Nothing Then
             If CampoOrdenar.ToString <> "" Then
                 Dv_DataView = MyDataSet.Tables.Item(No_Tabla).DefaultView
+                ' The sort expression is the field plus direction, for example "Nombre DESC". An
+                ' empty field leaves the view's sort as it was.
                 Dv_DataView.Sort = CampoOrdenar.ToString() & " " & ordenCrit
                 Return Dv_DataView
             End If
