@@ -144,16 +144,16 @@ Public Class Validaciones
         '- Sale Boolean según sea la existencia o no del campo.
 
         Dim ex As Exception
-        Dim existe_Tabla As Object
+        Dim obj_Tabla As Object
 
         ''Código de Formato...
         If IsNumeric(str_Tabla) Then
             ' A numeric string is turned into an Integer so that "0" selects the first table by
             ' position rather than a table named "0".
-            existe_Tabla = CInt(str_Tabla)
+            obj_Tabla = CInt(str_Tabla)
 
         Else
-            existe_Tabla = str_Tabla
+            obj_Tabla = str_Tabla
 
         End If
 
@@ -162,7 +162,7 @@ Public Class Validaciones
         ' column or empty table throws and also yields False.
         Try
             '- Aquí se busca el campo necesario en el dataset
-            If Len(Ds_General.Tables(existe_Tabla).Rows(0).Item(Str_Campo)) Then
+            If Len(Ds_General.Tables(obj_Tabla).Rows(0).Item(Str_Campo)) Then
                 Return True
 
             End If
@@ -382,12 +382,12 @@ Public Class Validaciones
     ''' </summary>
     Public Function VerificaExistenciaCampoError(ByVal MyDataSet As DataSet) As DataSet
 
-        Dim ObjValidaciones_a As New Validaciones
+        Dim ObjValidaciones As New Validaciones
 
         '- Verifica Existencia de Campo de Error
-        If ObjValidaciones_a.ExisteInfoEnDATASET(MyDataSet, "0") Then
-            If ObjValidaciones_a.VerificaExistenciaCampo(MyDataSet, "0", "DsCancelado") = False Then
-                If ObjValidaciones_a.VerificaExistenciaCampo(MyDataSet, "0", "DSCANCELADO") = False Then
+        If ObjValidaciones.ExisteInfoEnDATASET(MyDataSet, "0") Then
+            If ObjValidaciones.VerificaExistenciaCampo(MyDataSet, "0", "DsCancelado") = False Then
+                If ObjValidaciones.VerificaExistenciaCampo(MyDataSet, "0", "DSCANCELADO") = False Then
                     ' A column that is there but empty in the first row is not added again.
                     If Not MyDataSet.Tables(0).Columns.Contains("DsCancelado") Then
                         MyDataSet.Tables(0).Columns.Add("DsCancelado", GetType(System.String))
@@ -474,20 +474,20 @@ Public Class Validaciones
         'Declaracion de Objetos
         Dim dr As DataRow
         Dim dc As DataColumn
-        Dim blah As Object
+        Dim obj_Tabla As Object
 
         If IsNumeric(str_Tabla) Then
-            blah = CInt(str_Tabla)
+            obj_Tabla = CInt(str_Tabla)
         Else
-            blah = str_Tabla
+            obj_Tabla = str_Tabla
         End If
 
         'Declaracion de Variables
         Dim TipoColumna As String
 
         ' Reemplaza los valores nulos según el tipo de la columna
-        For Each dr In ds_General.Tables(blah).Rows
-            For Each dc In ds_General.Tables(blah).Columns
+        For Each dr In ds_General.Tables(obj_Tabla).Rows
+            For Each dc In ds_General.Tables(obj_Tabla).Columns
                 If dr.IsNull(dc.ColumnName) Then
                     TipoColumna = dc.DataType.Name
                     ' Matches the CLR type name of the column. Columns of any type not listed
@@ -519,19 +519,19 @@ Public Class Validaciones
 
         'Declaracion de Variables
         Dim Cont_ds As Integer
-        Dim blah As Object
+        Dim obj_Tabla As Object
 
         If IsNumeric(str_Tabla) Then
-            blah = CInt(str_Tabla)
+            obj_Tabla = CInt(str_Tabla)
         Else
-            blah = str_Tabla
+            obj_Tabla = str_Tabla
         End If
 
-        For Cont_ds = 1 To ds_General.Tables(blah).Rows.Count
+        For Cont_ds = 1 To ds_General.Tables(obj_Tabla).Rows.Count
 
             ' Rows are scanned in order and the first match ends the search; rows whose field is
             ' null are skipped. An empty table returns False.
-            If Not IsDBNull(ds_General.Tables(blah).Rows(Cont_ds - 1).Item(Campo_En_DataSet)) AndAlso ds_General.Tables(blah).Rows(Cont_ds - 1).Item(Campo_En_DataSet) = Informacion_Busqueda Then 'Existe el elemento
+            If Not IsDBNull(ds_General.Tables(obj_Tabla).Rows(Cont_ds - 1).Item(Campo_En_DataSet)) AndAlso ds_General.Tables(obj_Tabla).Rows(Cont_ds - 1).Item(Campo_En_DataSet) = Informacion_Busqueda Then 'Existe el elemento
                 Return True
 
             End If
@@ -546,21 +546,21 @@ Public Class Validaciones
 
         'Declaracion de Variables
         Dim Cont_ds As Integer
-        Dim blah As Object
+        Dim obj_Tabla As Object
 
         '- Pasemos a Validar la forma de la tabla...
         Try
             If IsNumeric(str_Tabla) Then
-                blah = CInt(str_Tabla)
+                obj_Tabla = CInt(str_Tabla)
             Else
-                blah = str_Tabla
+                obj_Tabla = str_Tabla
             End If
 
-            For Cont_ds = 1 To ds_General.Tables(blah).Rows.Count
-                If Not IsDBNull(ds_General.Tables(blah).Rows(Cont_ds - 1).Item(CampoBusqueda_En_DataSet)) AndAlso ds_General.Tables(blah).Rows(Cont_ds - 1).Item(CampoBusqueda_En_DataSet) = Informacion_Busqueda Then 'Existe el elemento
+            For Cont_ds = 1 To ds_General.Tables(obj_Tabla).Rows.Count
+                If Not IsDBNull(ds_General.Tables(obj_Tabla).Rows(Cont_ds - 1).Item(CampoBusqueda_En_DataSet)) AndAlso ds_General.Tables(obj_Tabla).Rows(Cont_ds - 1).Item(CampoBusqueda_En_DataSet) = Informacion_Busqueda Then 'Existe el elemento
                     ' Returns the value from the first matching row only. If nothing matches, the
                     ' result is "--".
-                    Return ds_General.Tables(blah).Rows(Cont_ds - 1).Item(CampoInformacion_En_DataSet)
+                    Return ds_General.Tables(obj_Tabla).Rows(Cont_ds - 1).Item(CampoInformacion_En_DataSet)
 
                 End If
             Next
