@@ -192,7 +192,6 @@ Public Class Encriptacion
     Private Function ExtraeDigito(ByVal Cantidad As Long) As Integer
         Dim Cadena As String
         Dim Serie As Long
-        Dim Digito As Long
 
         Dim I As Integer
 

@@ -176,7 +176,6 @@ Public Class EncriptacionURLWEB
     Private Function ExtraeDigito(ByVal Cantidad As Long) As Integer
         Dim Cadena As String
         Dim Serie As Long
-        Dim Digito As Long
 
         Dim I As Integer
 
