@@ -482,15 +482,6 @@ Public Class Formateo
             ' quito las comas del principio si hubiera
             str_temporal_parte = str_temporal_parte.TrimStart(",")
 
-            If str_CantidadDecimales.Length = 2 Then
-                If str_CantidadDecimales(1).Length > 2 Then
-                    str_temporal_parte = str_temporal_parte
-                Else
-                    str_temporal_parte = str_temporal_parte
-                End If
-            Else
-                str_temporal_parte = str_temporal_parte
-            End If
             ' returna la cantidad que hay que meter en la pantalla
             FormatoCantidad = str_temporal_parte
 
